@@ -21,13 +21,14 @@ Module Program
         Dim output As String
 
         ' i counts how many of the following arguments belong to the flag just read, so they are
-        ' skipped instead of being parsed as flags; for example, -pos 10 20 skips two.
+        ' skipped instead of being parsed as flags; for example, -pos 10 20 skips two. A flag
+        ' without all of its values goes to Case Else and is reported.
         For j = 0 To UBound(args)
             If i > 0 Then
                 i -= 1
                 Continue For
             End If
-            Select Case args(j)
+            Select Case If(j + If(args(j) = "-pos", 2, 1) > UBound(args), "", args(j))
                 Case "-i"
                     fi = args(j + 1)
                     i = 1
