@@ -16,35 +16,35 @@ Module Program
         Dim x0 As Integer = 0
         Dim y0 As Integer = 0
         Dim size As Integer = 25
-        Dim i As Integer = 0
+        Dim skip As Integer = 0
         Dim values() As String
         Dim output As String
 
-        ' i counts how many of the following arguments belong to the flag just read, so they are
+        ' skip counts how many of the following arguments belong to the flag just read, so they are
         ' skipped instead of being parsed as flags; for example, -pos 10 20 skips two. A flag
         ' without all of its values goes to Case Else and is reported.
         For j = 0 To UBound(args)
-            If i > 0 Then
-                i -= 1
+            If skip > 0 Then
+                skip -= 1
                 Continue For
             End If
             Select Case If(j + If(args(j) = "-pos", 2, 1) > UBound(args), "", args(j))
                 Case "-i"
                     fi = args(j + 1)
-                    i = 1
+                    skip = 1
                 Case "-o"
                     fo = args(j + 1)
-                    i = 1
+                    skip = 1
                 Case "-c"
                     csize = args(j + 1)
-                    i = 1
+                    skip = 1
                 Case "-pos"
                     x0 = args(j + 1)
                     y0 = args(j + 2)
-                    i = 2
+                    skip = 2
                 Case "-s"
                     size = args(j + 1)
-                    i = 1
+                    skip = 1
                 ' An unknown argument is reported, and parsing goes on after a key press.
                 Case Else
                     Console.WriteLine("Argument: " & j & " " & args(j) & "cannot been read")
